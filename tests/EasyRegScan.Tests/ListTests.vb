@@ -88,4 +88,29 @@ Public Class ListTests
             Assert.Equal(other, app.Ui.Text("txtLog"))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub CreateListAsksBeforeOverwritingAndListsThisMachinesComputers()
+        Dim list As String = Path.Combine(Program.Folder, "pclist.txt")
+        Program.WriteFile("pclist.txt", "\\PC1")
+        Using app As New Program()
+            app.Ui.Click("btnCreatePcList")
+            Assert.Equal("Warning!: " & Program.Folder & "\pclist.txt already exist. Are you sure you want to overwrite it?", app.Ui.WaitForDialog())
+            app.Ui.Answer("Cancel")
+            Assert.Equal("\\PC1" & Environment.NewLine, File.ReadAllText(list))
+            Assert.Equal({"\\PC1"}, app.Ui.Items())
+
+            File.Delete(list)
+            app.Ui.Click("btnCreatePcList")
+            Assert.Equal("File Loaded: The file was created and loaded succesfully.", app.Ui.WaitForDialog())
+            ' net view runs while the message is shown, as the program does not wait for it.
+            Dim deadline As Date = Now.AddSeconds(10)
+            Do Until File.Exists(list) AndAlso File.ReadAllText(list).Contains("The command completed successfully.") OrElse Now > deadline
+                Threading.Thread.Sleep(100)
+            Loop
+            app.Ui.Answer("OK")
+            Assert.Contains("\\LOCALHOST", app.Ui.Items())
+            Assert.True(app.Ui.Enabled("btnStart"))
+        End Using
+    End Sub
 End Class
