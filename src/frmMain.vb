@@ -106,18 +106,16 @@ Public Class frmMain
                     Client.Dispose()
                     Client = Nothing
 
-                    ' The remote text is read as single characters at positions 1 and 3. "1.2"
-                    ' gives major 1 and minor 2, so only one-digit parts are read correctly.
-                    Dim MajorVersion As Integer = CInt(Mid(Txt, 1, 1))
-                    Dim MinorVersion As Integer = CInt(Mid(Txt, 3, 1))
+                    ' The remote text is "major.minor": "1.10" gives major 1 and minor 10.
+                    Dim MajorVersion As Integer = CInt(Split(Txt, ".")(0))
+                    Dim MinorVersion As Integer = CInt(Split(Txt, ".")(1))
 
-                    ' The minor number is compared only when the remote major number is not
-                    ' greater than the running one.
+                    ' The minor number is compared only when the major numbers are equal.
                     If MajorVersion > My.Application.Info.Version.Major Then
                         If MessageBox.Show("A new version of EasyRegScan is available (" & MajorVersion & "." & MinorVersion & "). Do you want to go to the download page ?", "New version available", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = Windows.Forms.DialogResult.Yes Then
                             Process.Start("http://www.toolvendor.example/downloads/")
                         End If
-                    ElseIf MinorVersion > My.Application.Info.Version.Minor Then
+                    ElseIf MajorVersion = My.Application.Info.Version.Major AndAlso MinorVersion > My.Application.Info.Version.Minor Then
                         If MessageBox.Show("A new version of EasyRegScan is available (" & MajorVersion & "." & MinorVersion & "). Do you want to go to the download page ?", "New version available", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = Windows.Forms.DialogResult.Yes Then
                             Process.Start("http://www.toolvendor.example/downloads/")
                         End If
