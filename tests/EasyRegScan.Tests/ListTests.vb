@@ -1,4 +1,4 @@
-''' <summary>The list jobs: start, reload, add and remove computers.</summary>
+''' <summary>The list jobs: start, create list, reload, browse, add and remove computers.</summary>
 Public Class ListTests
 
     Public Sub New()

@@ -34,7 +34,7 @@ End Class
 
 ''' <summary>
 ''' Lives in the program's AppDomain and works its forms on their own thread, as a user would:
-''' clicks, typed text, the list's selection, and the answers to MessageBox and InputBox.
+''' clicks, typed text, the list's selection, and the answers to MessageBox, InputBox and the file dialog.
 ''' </summary>
 Public Class ProgramForms
     Inherits MarshalByRefObject
