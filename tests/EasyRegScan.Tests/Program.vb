@@ -43,9 +43,13 @@ Public Class ProgramForms
     ''' <summary>The stack depth of a call from the main message loop, with no dialog open.</summary>
     Private idleDepth As Integer
 
+    ''' <summary>
+    ''' Mono lists the form before its Load has run and its handle is made; until then Invoke runs on
+    ''' the caller's thread, so the wait lasts until Invoke is needed.
+    ''' </summary>
     Public Sub WaitForMainForm()
         Dim deadline As Date = Now.AddSeconds(30)
-        Do While main Is Nothing
+        Do While main Is Nothing OrElse Not main.InvokeRequired
             If Now > deadline Then Throw New TimeoutException("frmMain did not open")
             Thread.Sleep(100)
             Try
