@@ -26,8 +26,14 @@ Public Class Program
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Ui.CloseAll()
-        main.Join(10000)
+        ' After a failed assertion, closing a dialog can lead the program to its next one.
+        Dim deadline As Date = Now.AddSeconds(10)
+        Do
+            Try
+                Ui.CloseAll()
+            Catch ex As Exception
+            End Try
+        Loop Until main.Join(500) OrElse Now > deadline
         AppDomain.Unload(domain)
     End Sub
 End Class
@@ -153,9 +159,12 @@ Public Class ProgramForms
         Loop
     End Sub
 
+    ''' <summary>Closes the open dialogs, or the main form when none is open.</summary>
     Public Sub CloseAll()
         main.BeginInvoke(New Action(Sub()
-                                        For Each f As Form In Application.OpenForms.Cast(Of Form).Reverse().ToList()
+                                        Dim dialogs As List(Of Form) = Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot main).ToList()
+                                        If dialogs.Count = 0 Then main.Close()
+                                        For Each f As Form In dialogs
                                             f.Close()
                                         Next
                                     End Sub))
