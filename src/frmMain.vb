@@ -133,14 +133,14 @@ Public Class frmMain
     End Sub
 
     Private Sub btnCreatePcList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCreatePcList.Click
-        If My.Computer.FileSystem.FileExists(txtPCList.Text) Then
-            If MessageBox.Show(txtPCList.Text & " already exist. Are you sure you want to overwrite it?", "Warning!", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Cancel Then
+        If My.Computer.FileSystem.FileExists(My.Application.Info.DirectoryPath & "\pclist.txt") Then
+            If MessageBox.Show(My.Application.Info.DirectoryPath & "\pclist.txt" & " already exist. Are you sure you want to overwrite it?", "Warning!", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Cancel Then
                 Exit Sub
             End If
         End If
         ' net view prints machines as lines starting with "\\NAME", which LoadList picks out. The
-        ' output goes to pclist.txt in the current working directory.
-        Shell("cmd /C C:\WINDOWS\system32\net.exe view > pclist.txt", AppWinStyle.MinimizedFocus, False, -1)
+        ' output goes to pclist.txt beside the program, and Shell waits until it is written.
+        Shell("cmd /C C:\WINDOWS\system32\net.exe view > """ & My.Application.Info.DirectoryPath & "\pclist.txt""", AppWinStyle.MinimizedFocus, True, -1)
         ' Assigning Text raises txtPCList_TextChanged, which already calls LoadList when the file
         ' exists.
         txtPCList.Text = My.Application.Info.DirectoryPath & "\pclist.txt"

@@ -93,23 +93,22 @@ Public Class ListTests
     Public Sub CreateListAsksBeforeOverwritingAndListsThisMachinesComputers()
         Dim list As String = Path.Combine(Program.Folder, "pclist.txt")
         Program.WriteFile("pclist.txt", "\\PC1")
+        Program.WriteFile("other.txt", "\\PC9")
         Using app As New Program()
+            ' Create list writes pclist.txt beside the program, whichever list is shown.
+            app.Ui.Type("txtPCList", Path.Combine(Program.Folder, "other.txt"))
             app.Ui.Click("btnCreatePcList")
             Assert.Equal("Warning!: " & Program.Folder & "\pclist.txt already exist. Are you sure you want to overwrite it?", app.Ui.WaitForDialog())
             app.Ui.Answer("Cancel")
             Assert.Equal("\\PC1" & Environment.NewLine, File.ReadAllText(list))
-            Assert.Equal({"\\PC1"}, app.Ui.Items())
+            Assert.Equal({"\\PC9"}, app.Ui.Items())
 
             File.Delete(list)
+            Environment.CurrentDirectory = Path.GetTempPath()
             app.Ui.Click("btnCreatePcList")
             Assert.Equal("File Loaded: The file was created and loaded succesfully.", app.Ui.WaitForDialog())
-            ' net view runs while the message is shown, as the program does not wait for it.
-            Dim deadline As Date = Now.AddSeconds(10)
-            Do Until File.Exists(list) AndAlso File.ReadAllText(list).Contains("The command completed successfully.") OrElse Now > deadline
-                Threading.Thread.Sleep(100)
-            Loop
-            app.Ui.Answer("OK")
             Assert.Contains("\\LOCALHOST", app.Ui.Items())
+            app.Ui.Answer("OK")
             Assert.True(app.Ui.Enabled("btnStart"))
         End Using
     End Sub
