@@ -156,7 +156,7 @@ Public Class frmMain
         Else
             lvList.Items.Clear()
             Try
-                Dim fs As New FileStream(txtPCList.Text, FileMode.Open)
+                Dim fs As New FileStream(txtPCList.Text, FileMode.Open, FileAccess.Read)
                 Dim sr As New StreamReader(fs)
                 Dim goodLine As Boolean = False
                 Do While Not sr.EndOfStream

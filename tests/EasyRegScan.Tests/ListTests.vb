@@ -20,8 +20,11 @@ Public Class ListTests
     Public Sub ReloadReadsNetViewFormat()
         Using app As New Program()
             Program.WriteFile("pclist.txt", "Server Name            Remark", "-------------------------------", "\\pc1                  Office printer", "\\Pc2", "The command completed successfully.")
-            app.Ui.Click("btnReload")
-            Assert.Equal({"\\PC1", "\\PC2"}, app.Ui.Items())
+            ' The list is read while another program lets it be read only.
+            Using reader As New FileStream(Path.Combine(Program.Folder, "pclist.txt"), FileMode.Open, FileAccess.Read, FileShare.Read)
+                app.Ui.Click("btnReload")
+                Assert.Equal({"\\PC1", "\\PC2"}, app.Ui.Items())
+            End Using
             Assert.True(app.Ui.Enabled("btnStart"))
 
             Program.WriteFile("pclist.txt", "There are no entries in the list.")
