@@ -324,27 +324,27 @@ Public Class frmMain
                                         End If
                                     End If
                                 Next
-
-                                ' Cancellation is checked only after a whole host has been
-                                ' scanned, so Abort waits for the current machine's WMI calls or
-                                ' timeouts.
-                                If bw1.CancellationPending Then
-                                    e.Cancel = True
-                                    If blnHTML Then
-                                        sw.WriteLine("</table><br /><br />Canceled by user. - " & DateTime.Now.ToString & "<br /><br />")
-                                    Else
-                                        sw.WriteLine("Canceled by user. - " & DateTime.Now.ToString)
-                                    End If
-                                    ' After leaving the host loop, the "not found" and "End
-                                    ' looking" lines are still written, after the cancel line.
-                                    Exit For
-                                End If
                             Else
                                 If blnHTML Then
                                     sw.WriteLine("<tr><td>Unable to scan " & cp & " :: Try to ping the computer to make sure it is reachable</td></tr>")
                                 Else
                                     sw.WriteLine("Unable to scan " & cp & " :: Try to ping the computer to make sure it is reachable.")
                                 End If
+                            End If
+
+                            ' Cancellation is checked after each host, scanned or not answering
+                            ' the ping, so Abort waits for the current machine's WMI calls or
+                            ' timeouts.
+                            If bw1.CancellationPending Then
+                                e.Cancel = True
+                                If blnHTML Then
+                                    sw.WriteLine("</table><br /><br />Canceled by user. - " & DateTime.Now.ToString & "<br /><br />")
+                                Else
+                                    sw.WriteLine("Canceled by user. - " & DateTime.Now.ToString)
+                                End If
+                                ' After leaving the host loop, the "not found" and "End
+                                ' looking" lines are still written, after the cancel line.
+                                Exit For
                             End If
                         Catch
                             If blnHTML Then
@@ -516,6 +516,16 @@ Public Class frmMain
                                     sw.WriteLine("<tr><td colspan='2'>Unable to scan " & cp & " :: Try to ping the computer to make sure it is reachable.</td></tr>")
                                 Else
                                     sw.WriteLine("Unable to scan " & cp & " :: Try to ping the computer to make sure it is reachable.")
+                                End If
+
+                                If bw1.CancellationPending Then
+                                    e.Cancel = True
+                                    If blnHTML Then
+                                        sw.WriteLine("</table><br /><br />Canceled by user. - " & DateTime.Now.ToString & "<br /><br />")
+                                    Else
+                                        sw.WriteLine("Canceled by user. - " & DateTime.Now.ToString)
+                                    End If
+                                    Exit For
                                 End If
                             End If
                         Catch

@@ -76,8 +76,16 @@ Public Class ScanTests
     <Fact>
     Public Sub AbortStopsTheScanAndRestoresTheControls()
         AddEntry("acrobat", "DisplayName", "Adobe Acrobat 9.0.0 Professional")
-        Program.WriteFile("pclist.txt", Enumerable.Repeat("\\LOCALHOST", 50).ToArray())
+        ' An address kept for documentation, which no host answers.
+        Program.WriteFile("pclist.txt", Enumerable.Repeat("\\198.51.100.1", 30).ToArray())
         Using app As New Program()
+            app.Ui.Click("btnStart")
+            app.Ui.Click("btnAbort")
+            Assert.Equal("EasyRegScan: Operation was canceled.", app.Ui.WaitForDialog(10))
+            app.Ui.Answer("OK")
+
+            Program.WriteFile("pclist.txt", Enumerable.Repeat("\\LOCALHOST", 50).ToArray())
+            app.Ui.Click("btnReload")
             app.Ui.Check("cbAll")
             app.Ui.Click("btnStart")
             app.Ui.Click("btnAbort")
