@@ -32,6 +32,11 @@ Public Class frmMain
     ''' </summary>
     Dim blnAll As Boolean = False
     Dim blnHTML As Boolean = False
+    ''' <summary>
+    ''' The pattern and the report path are copied at Start for the same reason.
+    ''' </summary>
+    Dim strName As String
+    Dim strLog As String
 
     Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
         If Not My.Computer.FileSystem.FileExists(txtPCList.Text) Then
@@ -58,6 +63,8 @@ Public Class frmMain
             ' at must be back at zero before the worker starts, or the progress bar would continue
             ' from the previous run.
             at = 0
+            strName = txtName.Text
+            strLog = txtLog.Text
 
             ' RunWorkerAsync throws if the worker is still busy; Start is disabled right after to
             ' keep that from happening.
@@ -213,17 +220,17 @@ Public Class frmMain
                 Try
                     ' FileMode.Create truncates an existing report, so each run replaces the
                     ' previous output.
-                    Dim fs As New FileStream(txtLog.Text, FileMode.Create)
+                    Dim fs As New FileStream(strLog, FileMode.Create)
                     Dim sw As New StreamWriter(fs)
 
                     If blnHTML Then
                         sw.WriteLine("<html><head><title>EasyRegScan report</title></head><body bgcolor='#eeeeee'>")
                         sw.WriteLine("<table border><tr><td>")
-                        sw.WriteLine("<font size=4>Looking for " & txtName.Text & " - " & DateTime.Now.ToString & "</font></td></tr>")
+                        sw.WriteLine("<font size=4>Looking for " & strName & " - " & DateTime.Now.ToString & "</font></td></tr>")
                         sw.WriteLine("<tr><td><b>Found on (application detail)</b></td></tr>")
                     Else
                         sw.WriteLine("")
-                        sw.WriteLine("Looking for " & txtName.Text & " - " & DateTime.Now.ToString)
+                        sw.WriteLine("Looking for " & strName & " - " & DateTime.Now.ToString)
                     End If
 
                     Dim i As Integer = 0
@@ -301,7 +308,7 @@ Public Class frmMain
                                         ' matches anywhere in the name unless anchored with ^ and
                                         ' $. An invalid pattern throws on every host, and each
                                         ' host is then logged through the Catch below.
-                                        If Regex.IsMatch(result1, txtName.Text) Then
+                                        If Regex.IsMatch(result1, strName) Then
                                             ' bFound is never reset between hosts; the "not found"
                                             ' line is written only when no host matched at all.
                                             bFound = True
@@ -313,7 +320,7 @@ Public Class frmMain
                                             ' This stops at the first matching entry, so each host
                                             ' gets at most one "Found on" line.
                                             Exit For
-                                        ElseIf result1 = txtName.Text Then
+                                        ElseIf result1 = strName Then
                                             bFound = True
                                             If blnHTML Then
                                                 sw.WriteLine("<tr><td>Found on " & System.Net.WebUtility.HtmlEncode(cp) & " : " & System.Net.WebUtility.HtmlEncode(result1) & "</td></tr>")
@@ -377,9 +384,9 @@ Public Class frmMain
                     End If
 
                     If blnHTML Then
-                        sw.WriteLine("<tr><td><b>End looking for application : " & txtName.Text & " - " & DateTime.Now.ToString & "</b></td></tr></table><br /><br />")
+                        sw.WriteLine("<tr><td><b>End looking for application : " & strName & " - " & DateTime.Now.ToString & "</b></td></tr></table><br /><br />")
                     Else
-                        sw.WriteLine("End looking for application : " & txtName.Text & " - " & DateTime.Now.ToString)
+                        sw.WriteLine("End looking for application : " & strName & " - " & DateTime.Now.ToString)
                     End If
                     sw.Close()
                     fs.Close()
@@ -393,7 +400,7 @@ Public Class frmMain
                 End Try
             Else
                 Try
-                    Dim fs As New FileStream(txtLog.Text, FileMode.Create)
+                    Dim fs As New FileStream(strLog, FileMode.Create)
                     Dim sw As New StreamWriter(fs)
 
                     If blnHTML Then
