@@ -95,9 +95,9 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' This checks a remote version text file. Every failure (no network, download or parse error)
-    ''' is swallowed by the empty Catch. Show = True, from the Updates button, also reports when the
-    ''' running version is current.
+    ''' This checks a remote version text file. At start every failure is silent. Show = True, from
+    ''' the Updates button, reports a download or parse error, and also reports when the running
+    ''' version is current.
     ''' </summary>
     Private Sub CheckForUpdate(Optional ByVal Show As Boolean = False)
         Try
@@ -136,6 +136,7 @@ Public Class frmMain
                 End If
             End If
         Catch
+            If Show Then MessageBox.Show("Unable to check for updates : " & Err.Description, "EasyRegScan", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 
