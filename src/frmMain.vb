@@ -695,6 +695,8 @@ Public Class frmMain
         Catch ex As PingException
             message_ = "Error connecting to " & adresseIP & vbNewLine & "More info : " & Err.Description
             Return message_
+        Finally
+            monPing.Dispose()
         End Try
     End Function
 
