@@ -141,17 +141,18 @@ Public Class frmMain
     End Sub
 
     Private Sub btnCreatePcList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCreatePcList.Click
-        If My.Computer.FileSystem.FileExists(My.Application.Info.DirectoryPath & "\pclist.txt") Then
-            If MessageBox.Show(My.Application.Info.DirectoryPath & "\pclist.txt" & " already exist. Are you sure you want to overwrite it?", "Warning!", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Cancel Then
+        Dim ListPath As String = My.Application.Info.DirectoryPath & "\pclist.txt"
+        If My.Computer.FileSystem.FileExists(ListPath) Then
+            If MessageBox.Show(ListPath & " already exist. Are you sure you want to overwrite it?", "Warning!", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Cancel Then
                 Exit Sub
             End If
         End If
         ' net view prints machines as lines starting with "\\NAME", which LoadList picks out. The
         ' output goes to pclist.txt beside the program, and Shell waits until it is written.
-        Shell("cmd /C C:\WINDOWS\system32\net.exe view > """ & My.Application.Info.DirectoryPath & "\pclist.txt""", AppWinStyle.MinimizedFocus, True, -1)
+        Shell("cmd /C C:\WINDOWS\system32\net.exe view > """ & ListPath & """", AppWinStyle.MinimizedFocus, True, -1)
         ' Assigning Text raises txtPCList_TextChanged, which already calls LoadList when the file
         ' exists.
-        txtPCList.Text = My.Application.Info.DirectoryPath & "\pclist.txt"
+        txtPCList.Text = ListPath
         MessageBox.Show("The file was created and loaded succesfully.", "File Loaded", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         LoadList()
