@@ -78,11 +78,11 @@ Public Class frmMain
     ''' <summary>
     ''' This only requests cancellation and does not wait for the worker to stop.
     ''' </summary>
-    Private Sub frmRAS_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub frmMain_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         bw1.CancelAsync()
     End Sub
 
-    Private Sub frmRAS_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         ' Assigning these Text properties raises TextChanged. The PC list assignment loads the
         ' list when the file exists, and both replace the designer's defaults.
         txtLog.Text = My.Application.Info.DirectoryPath & "\regscan.log"
