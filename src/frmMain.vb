@@ -264,12 +264,10 @@ Public Class frmMain
                             bw1.ReportProgress(percentDone)
 
                             If getPingTime(cp, 1000) = "OK" Then
-                                Dim userName = cp
-                                Dim userPass = ""
                                 Dim KeyPath As String = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\"
                                 Dim oScope As ManagementScope = _
                                     New ManagementScope()
-                                oScope.Path.Server = userName
+                                oScope.Path.Server = cp
                                 oScope.Path.NamespacePath = "root\default"
                                 oScope.Options.EnablePrivileges = True
                                 Dim oTime As TimeSpan = New TimeSpan(0, 0, 0, 5)
@@ -294,7 +292,6 @@ Public Class frmMain
                                 Dim subkeys() As String = _
                                     CType(outParams.Properties("sNames").Value, String())
                                 For Each subkey As String In subkeys
-                                    Dim Work As String = subkey
                                     inParams = oClass.GetMethodParameters("GetStringValue")
                                     inParams.SetPropertyValue("hDefKey", CType("&H" & Hex(&H80000002), Long))
                                     inParams.SetPropertyValue("sSubKeyName", KeyPath & subkey)
@@ -436,21 +433,19 @@ Public Class frmMain
                             bw1.ReportProgress(percentDone)
 
                             If getPingTime(cp, 1000) = "OK" Then
-                                Dim userName = cp
-                                Dim userPass = ""
                                 Dim KeyPath As String = "SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\"
                                 Dim oScope As ManagementScope = _
                                     New ManagementScope()
-                                oScope.Path.Server = userName
+                                oScope.Path.Server = cp
                                 oScope.Path.NamespacePath = "root\default"
                                 oScope.Options.EnablePrivileges = True
                                 ' The "Start for" header is written before Connect. A host that
                                 ' then fails gets an "Unable to scan" line and no matching "End
                                 ' for" line.
                                 If blnHTML Then
-                                    sw.WriteLine("<tr><td colspan='2'><b>Start for " & userName & "</b></td></tr>")
+                                    sw.WriteLine("<tr><td colspan='2'><b>Start for " & cp & "</b></td></tr>")
                                 Else
-                                    sw.WriteLine("============== Start for " & userName & " ==============")
+                                    sw.WriteLine("============== Start for " & cp & " ==============")
                                 End If
                                 ' The connect timeout is 3 seconds in this branch and 5 seconds in
                                 ' the single-application branch.
@@ -471,7 +466,6 @@ Public Class frmMain
                                     CType(outParams.Properties("sNames").Value, String())
                                 For Each subkey As String In subkeys
                                     Dim Version As String = "N/A"
-                                    Dim Work As String = subkey
 
                                     'Gets the DisplayName registry key value
                                     inParams = oClass.GetMethodParameters("GetStringValue")
@@ -516,9 +510,9 @@ Public Class frmMain
                                 End If
 
                                 If blnHTML Then
-                                    sw.WriteLine("<tr><td colspan='2'><b>End for " & userName & "</b></td></tr>")
+                                    sw.WriteLine("<tr><td colspan='2'><b>End for " & cp & "</b></td></tr>")
                                 Else
-                                    sw.WriteLine("============== End for " & userName & " ==============")
+                                    sw.WriteLine("============== End for " & cp & " ==============")
                                 End If
                             Else
                                 If blnHTML Then
