@@ -279,10 +279,10 @@ Public Class frmMain
 
                                 Dim inParams As ManagementBaseObject = _
                                     oClass.GetMethodParameters("EnumKey")
-                                ' &H80000002 is the HKEY_LOCAL_MACHINE root. The string round trip
-                                ' hands StdRegProv a Long for its hDefKey parameter, and the same
-                                ' conversion is repeated for every call below.
-                                inParams.SetPropertyValue("hDefKey", CType("&H" & Hex(&H80000002), Long))
+                                ' &H80000002 is the HKEY_LOCAL_MACHINE root. The L suffix hands
+                                ' StdRegProv a positive Long for its hDefKey parameter, here and in
+                                ' every call below.
+                                inParams.SetPropertyValue("hDefKey", &H80000002L)
                                 inParams.SetPropertyValue("sSubKeyName", KeyPath)
                                 Dim outParams As ManagementBaseObject = _
                                     oClass.InvokeMethod("EnumKey", inParams, Nothing)
@@ -293,7 +293,7 @@ Public Class frmMain
                                     CType(outParams.Properties("sNames").Value, String())
                                 For Each subkey As String In subkeys
                                     inParams = oClass.GetMethodParameters("GetStringValue")
-                                    inParams.SetPropertyValue("hDefKey", CType("&H" & Hex(&H80000002), Long))
+                                    inParams.SetPropertyValue("hDefKey", &H80000002L)
                                     inParams.SetPropertyValue("sSubKeyName", KeyPath & subkey)
                                     inParams.SetPropertyValue("sValueName", "DisplayName")
                                     outParams = oClass.InvokeMethod("GetStringValue", inParams, Nothing)
@@ -458,7 +458,7 @@ Public Class frmMain
 
                                 Dim inParams As ManagementBaseObject = _
                                     oClass.GetMethodParameters("EnumKey")
-                                inParams.SetPropertyValue("hDefKey", CType("&H" & Hex(&H80000002), Long))
+                                inParams.SetPropertyValue("hDefKey", &H80000002L)
                                 inParams.SetPropertyValue("sSubKeyName", KeyPath)
                                 Dim outParams As ManagementBaseObject = _
                                     oClass.InvokeMethod("EnumKey", inParams, Nothing)
@@ -469,7 +469,7 @@ Public Class frmMain
 
                                     'Gets the DisplayName registry key value
                                     inParams = oClass.GetMethodParameters("GetStringValue")
-                                    inParams.SetPropertyValue("hDefKey", CType("&H" & Hex(&H80000002), Long))
+                                    inParams.SetPropertyValue("hDefKey", &H80000002L)
                                     inParams.SetPropertyValue("sSubKeyName", KeyPath & subkey)
                                     inParams.SetPropertyValue("sValueName", "DisplayName")
                                     outParams = oClass.InvokeMethod("GetStringValue", inParams, Nothing)
@@ -477,7 +477,7 @@ Public Class frmMain
 
                                     'Gets the DisplayVersion registry key value
                                     inParams = oClass.GetMethodParameters("GetStringValue")
-                                    inParams.SetPropertyValue("hDefKey", CType("&H" & Hex(&H80000002), Long))
+                                    inParams.SetPropertyValue("hDefKey", &H80000002L)
                                     inParams.SetPropertyValue("sSubKeyName", KeyPath & subkey)
                                     inParams.SetPropertyValue("sValueName", "DisplayVersion")
                                     outParams = oClass.InvokeMethod("GetStringValue", inParams, Nothing)
